@@ -1271,9 +1271,9 @@ Partial Class admin_securitygroups_default
                             End If
 
                             rowCount += 1
-                            If rowCount = 0 Then ADUserAccountEnabledStatus = CType(2, Integer)
 
                         Next
+                        If rowCount = 0 Then ADUserAccountEnabledStatus = CType(2, Integer)
 
                     End Using
 

@@ -1,0 +1,206 @@
+' Stands in for System.DirectoryServices (DirectoryEntry, DirectorySearcher) over Mono's Novell LDAP client.
+' Values come back as strings; NativeGuid comes from the entry's entryUUID.
+Imports System.Collections.Generic
+Imports System.Collections.Specialized
+Imports Novell.Directory.Ldap
+
+Namespace System.DirectoryServices
+
+    Public Enum AuthenticationTypes
+        Secure = 1
+        SecureSocketsLayer = 2
+    End Enum
+
+    Public Enum SearchScope
+        Subtree = 2
+    End Enum
+
+    ' One bound connection to a server given as "host" or "host:port", opened on first use.
+    Friend Class LdapServer
+        Implements IDisposable
+
+        Private ReadOnly Host As String, Port As Integer, Ssl As Boolean, User As String, Password As String
+        Private Conn As LdapConnection
+
+        Sub New(server As String, ssl As Boolean, user As String, password As String)
+            Dim parts = server.Split(":"c)
+            Host = parts(0)
+            Port = If(parts.Length > 1, CInt(parts(1)), If(ssl, 636, 389))
+            Me.Ssl = ssl
+            Me.User = user
+            Me.Password = password
+        End Sub
+
+        Function Connection() As LdapConnection
+            If Conn Is Nothing Then
+                Conn = New LdapConnection()
+                Conn.SecureSocketLayer = Ssl
+                Conn.Connect(Host, Port)
+                Conn.Bind(LdapConnection.Ldap_V3, User, Password)
+            End If
+            Return Conn
+        End Function
+
+        ' Entries matching filter under base ("" is the server's default base); attrs Nothing reads all.
+        Function Search(base As String, scope As Integer, filter As String, attrs As String(), Optional timeLimit As Integer = 0) As List(Of LdapEntry)
+            Dim constraints = Connection().SearchConstraints
+            constraints.ServerTimeLimit = timeLimit
+            Dim found As New List(Of LdapEntry)
+            Try
+                Dim results = Conn.Search(base, scope, filter, attrs, False, constraints)
+                While results.hasMore()
+                    found.Add(results.next())
+                End While
+            Catch ex As LdapException When ex.ResultCode = LdapException.NO_SUCH_OBJECT
+            End Try
+            Return found
+        End Function
+
+        ' The entry at dn with its attributes, its class and its entryUUID, if it matches filter; else Nothing.
+        Function Read(dn As String, Optional filter As String = "(objectClass=*)") As LdapEntry
+            Dim found = Search(dn, LdapConnection.SCOPE_BASE, filter, {"*", "structuralObjectClass", "entryUUID"})
+            Return If(found.Count = 0, Nothing, found(0))
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If Conn IsNot Nothing Then Conn.Disconnect()
+            Conn = Nothing
+        End Sub
+    End Class
+
+    Public Class DirectoryEntry
+        Implements IDisposable
+
+        Friend ReadOnly Server As LdapServer, Dn As String
+        Private ReadOnly OwnsServer As Boolean
+        Private Entry As LdapEntry, Props As PropertyCollection
+
+        ' path is "LDAP://host" or "LDAP://host:port": the server's default base.
+        Public Sub New(path As String, username As String, password As String, authenticationType As AuthenticationTypes)
+            Server = New LdapServer(path.Substring(7), authenticationType = AuthenticationTypes.SecureSocketsLayer, username, password)
+            Dn = ""
+            OwnsServer = True
+        End Sub
+
+        Friend Sub New(server As LdapServer, dn As String)
+            Me.Server = server
+            Me.Dn = dn
+        End Sub
+
+        Private Function Loaded() As LdapEntry
+            If Entry Is Nothing Then Entry = Server.Read(Dn)
+            Return Entry
+        End Function
+
+        Public ReadOnly Property Properties As PropertyCollection
+            Get
+                If Props Is Nothing Then Props = New PropertyCollection(Loaded())
+                Return Props
+            End Get
+        End Property
+
+        Public ReadOnly Property NativeGuid As String
+            Get
+                Dim uuid = Loaded().getAttribute("entryUUID")
+                Return If(uuid Is Nothing, Nothing, uuid.StringValue.Replace("-", ""))
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If OwnsServer Then Server.Dispose()
+        End Sub
+    End Class
+
+    Public Class PropertyCollection
+        Private ReadOnly Values As New Dictionary(Of String, PropertyValueCollection)(StringComparer.OrdinalIgnoreCase)
+
+        Friend Sub New(entry As LdapEntry)
+            For Each attr As LdapAttribute In entry.getAttributeSet()
+                Values(attr.Name) = New PropertyValueCollection(attr.StringValueArray)
+            Next
+        End Sub
+
+        Default Public ReadOnly Property Item(propertyName As String) As PropertyValueCollection
+            Get
+                If Contains(propertyName) Then Return Values(propertyName)
+                Return New PropertyValueCollection(New String() {})
+            End Get
+        End Property
+
+        Public Function Contains(propertyName As String) As Boolean
+            Return Values.ContainsKey(propertyName)
+        End Function
+    End Class
+
+    Public Class PropertyValueCollection
+        Private ReadOnly Strings As String()
+
+        Friend Sub New(strings As String())
+            Me.Strings = strings
+        End Sub
+
+        ' Nothing, the one value, or all values as an array.
+        Public ReadOnly Property Value As Object
+            Get
+                If Strings.Length = 0 Then Return Nothing
+                If Strings.Length = 1 Then Return Strings(0)
+                Return Strings
+            End Get
+        End Property
+    End Class
+
+    Public Class DirectorySearcher
+        Implements IDisposable
+
+        Private ReadOnly Root As DirectoryEntry
+
+        Public Sub New(searchRoot As DirectoryEntry)
+            Root = searchRoot
+        End Sub
+
+        ' All results are read in one search (the server sets no size limit).
+        Public Property PageSize As Integer
+        Public Property SearchScope As SearchScope = SearchScope.Subtree
+        Public ReadOnly Property PropertiesToLoad As New StringCollection
+        Public Property ServerTimeLimit As TimeSpan = TimeSpan.FromSeconds(-1)
+        Public Property Filter As String = "(objectClass=*)"
+
+        Public Function FindAll() As SearchResultCollection
+            Dim attrs As String() = Nothing
+            If PropertiesToLoad.Count > 0 Then
+                attrs = New String(PropertiesToLoad.Count - 1) {}
+                PropertiesToLoad.CopyTo(attrs, 0)
+            End If
+            Dim results As New SearchResultCollection
+            For Each entry In Root.Server.Search(Root.Dn, SearchScope, Filter, attrs, Math.Max(0, CInt(ServerTimeLimit.TotalSeconds)))
+                results.Add(New SearchResult(Root.Server, entry.DN))
+            Next
+            Return results
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class SearchResultCollection
+        Inherits List(Of SearchResult)
+        Implements IDisposable
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class SearchResult
+        Private ReadOnly Server As LdapServer, Dn As String
+
+        Friend Sub New(server As LdapServer, dn As String)
+            Me.Server = server
+            Me.Dn = dn
+        End Sub
+
+        Public Function GetDirectoryEntry() As DirectoryEntry
+            Return New DirectoryEntry(Server, Dn)
+        End Function
+    End Class
+
+End Namespace
