@@ -608,11 +608,11 @@ Partial Class admin_securitygroups_default
         ' the count to 10, and since 10 <= 10 it is added. The next one raises it to 11 and is
         ' skipped. Disabled users do not raise the count, but they are still skipped once the
         ' count is over the limit.
-        Dim intNumberOfUsers As Integer = Passwordstate.User.QueryNumberOfUsers()
+        Dim intNumberOfUsers As Integer = QueryNumberOfUsers()
 
         ' We only enforce No of licenses for the Default Passwordstate Site, all other Sites do not have access to Passwordstate licensing information
         If SiteID = "0" Then
-            intLicensesAllowed = Passwordstate.License.QueryNumberOfLicenses()
+            intLicensesAllowed = QueryNumberOfLicenses()
         Else
             intLicensesAllowed = 0
         End If
