@@ -2,7 +2,6 @@ Imports System.Collections.Generic
 Imports System.Net
 Imports System.Net.Http
 Imports System.Text.RegularExpressions
-Imports System.Web
 
 ''' <summary>
 ''' A browser of its own (cookies, so its own session) that GETs the page and posts it back the way a browser does:
@@ -54,7 +53,7 @@ Public Class Browser
     End Function
 
     Private Shared Function Attribute(tag As String, name As String) As String
-        Return HttpUtility.HtmlDecode(Regex.Match(tag, "\b" & name & "=""([^""]*)""").Groups(1).Value)
+        Return WebUtility.HtmlDecode(Regex.Match(tag, "\b" & name & "=""([^""]*)""").Groups(1).Value)
     End Function
 
 End Class

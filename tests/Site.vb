@@ -67,7 +67,7 @@ Public Class Site
     ''' <summary>Runs SQL on the site's database; each ? takes the next value.</summary>
     Public Function Sql(statement As String, ParamArray values() As Object) As List(Of Object)
         Dim result As New List(Of Object)
-        Using connection As New SqliteConnection("Data Source=" & Path.Combine(Folder, "site/App_Data/database.db"))
+        Using connection As New SqliteConnection("Data Source=" & Path.Combine(Folder, "site/App_Data/database.db") & ";Journal Mode=WAL")
             connection.Open()
             Using command As New SqliteCommand(statement, connection)
                 For Each value In values
@@ -88,6 +88,19 @@ Public Class Site
         Run("ldapadd", LdapArguments(), text)
     End Sub
 
+    ''' <summary>The LDIF of a directory user under dc=corp,dc=local (512 enabled, 514 disabled).</summary>
+    Public Shared Function UserEntry(sam As String, first As String, surname As String, Optional control As Integer = 512, Optional more As String = "") As String
+        Return "dn: cn=" & sam & ",dc=corp,dc=local" & vbLf & "objectClass: user" & vbLf & "cn: " & sam & vbLf & "sn: " & surname & vbLf &
+            "givenName: " & first & vbLf & "sAMAccountName: " & sam & vbLf & "userAccountControl: " & control & vbLf &
+            "userPrincipalName: " & sam & "@corp.local" & vbLf & If(more = "", "", more & vbLf) & vbLf
+    End Function
+
+    ''' <summary>The LDIF of a directory group with the given member names (users or groups).</summary>
+    Public Shared Function GroupEntry(name As String, sid As String, ParamArray members() As String) As String
+        Return "dn: cn=" & name & ",dc=corp,dc=local" & vbLf & "objectClass: group" & vbLf & "cn: " & name & vbLf & "objectSid: " & sid & vbLf &
+            String.Concat(Array.ConvertAll(members, Function(m) "member: cn=" & m & ",dc=corp,dc=local" & vbLf)) & vbLf
+    End Function
+
     Private Function LdapArguments() As String
         Return "-x -H ldap://127.0.0.1:" & LdapPort & " -D cn=admin,dc=corp,dc=local -w admin"
     End Function
@@ -105,6 +118,7 @@ Public Class Site
     Public Sub Dispose() Implements IDisposable.Dispose
         Run("kill", "-TERM " & Host.Id)
         Host.WaitForExit(30000)
+        Run("rm", "-rf " & Folder)
     End Sub
 
 End Class
