@@ -27,4 +27,17 @@ Public Class DeleteTests
         Assert.Contains(Site.Sql("SELECT Description FROM Auditing"), Function(d) d.ToString().Contains("'Finance'"))
     End Sub
 
+    <Fact>
+    Public Sub PassiveNodeDisablesTheActions()
+        Setting("PassiveNode", True)
+        AddGroup("Finance")
+        Dim browser As New Browser(Site)
+        Dim html = browser.Open()
+        Assert.Matches("id=""AddLocalSGButton""[^>]*class=""[^""]*stLink_Disabled""", html)
+        Assert.Matches("<select[^>]*name=""GridActionsComboBox""[^>]*disabled", html)
+
+        browser.PostBack(InRow(html, "Finance", "RadMenu1"), "0:2")
+        Assert.Single(Site.Sql("SELECT SecurityGroupID FROM SecurityGroups"))
+    End Sub
+
 End Class
