@@ -24,7 +24,7 @@ Public Class Site
             Repo = Path.GetDirectoryName(Repo.TrimEnd("/"c))
         Loop
         Folder = Path.Combine(Path.GetTempPath(), "sgtests-" & Guid.NewGuid().ToString("N"))
-        Run("mkdir", "-p " & Folder)
+        Directory.CreateDirectory(Folder)
         Run("cp", "-r " & Path.Combine(Repo, "site") & " " & Folder)
         File.Delete(Path.Combine(Folder, "site/App_Data/database.db"))
         AppDomain.CurrentDomain.SetData("DataDirectory", Path.Combine(Folder, "site/App_Data"))
