@@ -33,15 +33,6 @@ Namespace Telerik.Web.UI
 
     Public Class RadComboBoxSelectedIndexChangedEventArgs
         Inherits EventArgs
-
-        Public Sub New(text As String, oldText As String, value As String, oldValue As String)
-            Me.Text = text : Me.OldText = oldText : Me.Value = value : Me.OldValue = oldValue
-        End Sub
-
-        Public ReadOnly Property Text As String
-        Public ReadOnly Property OldText As String
-        Public ReadOnly Property Value As String
-        Public ReadOnly Property OldValue As String
     End Class
 
     Public Class RadComboBox
@@ -51,8 +42,6 @@ Namespace Telerik.Web.UI
         Private Const Script As String =
             "function rcbChange(s,fn,id){var v=s.value,c=false;if(window[fn])window[fn](s,{get_item:function(){return{get_value:function(){return v}," &
             "get_text:function(){return s.options[s.selectedIndex].text}}},set_cancel:function(b){c=b}});if(c)s.value=s.getAttribute('data-value');else __doPostBack(id,'')}"
-
-        Private _oldItem As New RadComboBoxItem
 
         Public Event SelectedIndexChanged(sender As Object, e As RadComboBoxSelectedIndexChangedEventArgs)
 
@@ -86,14 +75,12 @@ Namespace Telerik.Web.UI
         Public Function LoadPostData(postDataKey As String, postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
             Dim index = Items.FindIndex(Function(i) i.Value = postCollection(postDataKey))
             If index < 0 OrElse index = SelectedIndex Then Return False
-            If SelectedIndex >= 0 AndAlso SelectedIndex < Items.Count Then _oldItem = Items(SelectedIndex)
             SelectedIndex = index
             Return True
         End Function
 
         Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-            Dim item = Items(SelectedIndex)
-            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(item.Text, _oldItem.Text, item.Value, _oldItem.Value))
+            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs())
         End Sub
 
         Protected Overrides Sub OnPreRender(e As EventArgs)

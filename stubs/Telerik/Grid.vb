@@ -121,14 +121,9 @@ Namespace Telerik.Web.UI
     Public Class GridCommandEventArgs
         Inherits CommandEventArgs
 
-        Public Sub New(item As GridItem, commandSource As Object, e As CommandEventArgs)
+        Public Sub New(e As CommandEventArgs)
             MyBase.New(e)
-            Me.Item = item
-            Me.CommandSource = commandSource
         End Sub
-
-        Public ReadOnly Property Item As GridItem
-        Public ReadOnly Property CommandSource As Object
     End Class
 
     Public MustInherit Class GridColumn
@@ -212,7 +207,7 @@ Namespace Telerik.Web.UI
         ' A command from a control in the row (e.g. a LinkButton) reaches the grid as its ItemCommand.
         Protected Overrides Function OnBubbleEvent(source As Object, args As EventArgs) As Boolean
             If TypeOf args Is GridCommandEventArgs OrElse Not TypeOf args Is CommandEventArgs Then Return False
-            RaiseBubbleEvent(Me, New GridCommandEventArgs(Me, source, args))
+            RaiseBubbleEvent(Me, New GridCommandEventArgs(args))
             Return True
         End Function
     End Class
