@@ -34,8 +34,8 @@ Namespace System.DirectoryServices.AccountManagement
             Server = New LdapServer(name, (options And ContextOptions.SecureSocketLayer) <> 0, userName, password)
         End Sub
 
+        ' The server's shared connection stays open.
         Public Sub Dispose() Implements IDisposable.Dispose
-            Server.Dispose()
         End Sub
     End Class
 

@@ -1,5 +1,7 @@
 ' Stands in for System.DirectoryServices (DirectoryEntry, DirectorySearcher) over Mono's Novell LDAP client.
 ' Values come back as strings; NativeGuid comes from the entry's entryUUID.
+' Connections are kept open and shared, never disconnected nor dropped while their reader thread runs: Mono's
+' Novell client aborts that thread on Disconnect and in its finalizers, and a thread abort can kill the host.
 Imports System.Collections.Generic
 Imports System.Collections.Specialized
 Imports Novell.Directory.Ldap
@@ -15,12 +17,12 @@ Namespace System.DirectoryServices
         Subtree = 2
     End Enum
 
-    ' One bound connection to a server given as "host" or "host:port", opened on first use.
+    ' A server given as "host" or "host:port" and the account that binds to it before each search.
     Friend Class LdapServer
-        Implements IDisposable
-
+        ' One connection per host, port and SSL, shared by every caller: replaced only once it is no longer connected
+        ' (the server closed it, or it never connected), when its reader thread has ended by itself.
+        Private Shared ReadOnly Connections As New Dictionary(Of String, LdapConnection)
         Private ReadOnly Host As String, Port As Integer, Ssl As Boolean, User As String, Password As String
-        Private Conn As LdapConnection
 
         Sub New(server As String, ssl As Boolean, user As String, password As String)
             Dim parts = server.Split(":"c)
@@ -31,28 +33,35 @@ Namespace System.DirectoryServices
             Me.Password = password
         End Sub
 
-        Function Connection() As LdapConnection
-            If Conn Is Nothing Then
-                Conn = New LdapConnection()
-                Conn.SecureSocketLayer = Ssl
-                Conn.Connect(Host, Port)
-                Conn.Bind(LdapConnection.Ldap_V3, User, Password)
+        ' The shared connection, bound with this account; the caller holds the lock on Connections.
+        Private Function Connection() As LdapConnection
+            Dim key = Host & ":" & Port & ":" & Ssl
+            Dim conn As LdapConnection = Nothing
+            If Not Connections.TryGetValue(key, conn) OrElse Not conn.Connected Then
+                conn = New LdapConnection()
+                conn.SecureSocketLayer = Ssl
+                Connections(key) = conn
+                conn.Connect(Host, Port)
             End If
-            Return Conn
+            conn.Bind(LdapConnection.Ldap_V3, User, Password)
+            Return conn
         End Function
 
         ' Entries matching filter under base ("" is the server's default base); attrs Nothing reads all.
         Function Search(base As String, scope As Integer, filter As String, attrs As String(), Optional timeLimit As Integer = 0) As List(Of LdapEntry)
-            Dim constraints = Connection().SearchConstraints
-            constraints.ServerTimeLimit = timeLimit
             Dim found As New List(Of LdapEntry)
-            Try
-                Dim results = Conn.Search(base, scope, filter, attrs, False, constraints)
-                While results.hasMore()
-                    found.Add(results.next())
-                End While
-            Catch ex As LdapException When ex.ResultCode = LdapException.NO_SUCH_OBJECT
-            End Try
+            SyncLock Connections
+                Dim conn = Connection()
+                Dim constraints = conn.SearchConstraints
+                constraints.ServerTimeLimit = timeLimit
+                Try
+                    Dim results = conn.Search(base, scope, filter, attrs, False, constraints)
+                    While results.hasMore()
+                        found.Add(results.next())
+                    End While
+                Catch ex As LdapException When ex.ResultCode = LdapException.NO_SUCH_OBJECT
+                End Try
+            End SyncLock
             Return found
         End Function
 
@@ -61,25 +70,18 @@ Namespace System.DirectoryServices
             Dim found = Search(dn, LdapConnection.SCOPE_BASE, filter, {"*", "structuralObjectClass", "entryUUID"})
             Return If(found.Count = 0, Nothing, found(0))
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            If Conn IsNot Nothing Then Conn.Disconnect()
-            Conn = Nothing
-        End Sub
     End Class
 
     Public Class DirectoryEntry
         Implements IDisposable
 
         Friend ReadOnly Server As LdapServer, Dn As String
-        Private ReadOnly OwnsServer As Boolean
         Private Entry As LdapEntry, Props As PropertyCollection
 
         ' path is "LDAP://host" or "LDAP://host:port": the server's default base.
         Public Sub New(path As String, username As String, password As String, authenticationType As AuthenticationTypes)
             Server = New LdapServer(path.Substring(7), authenticationType = AuthenticationTypes.SecureSocketsLayer, username, password)
             Dn = ""
-            OwnsServer = True
         End Sub
 
         Friend Sub New(server As LdapServer, dn As String)
@@ -107,7 +109,6 @@ Namespace System.DirectoryServices
         End Property
 
         Public Sub Dispose() Implements IDisposable.Dispose
-            If OwnsServer Then Server.Dispose()
         End Sub
     End Class
 
