@@ -455,6 +455,8 @@ Partial Class admin_securitygroups_default
     Function QuerySecurityGroupsMembership_AD(ByVal intSecurityGroupID As Integer, ByVal strSecurityGroup As String, ByVal FQDN As String, ByVal ObjectSID As String, ByVal LDAP As Boolean, ByVal DomainControllerFQDN As String) As Boolean
 
         Dim boolUserMembershipQueriedSuccessfully As Boolean = False
+        Dim principalContext As New Object
+        Dim group As GroupPrincipal = Nothing
 
         Try
             Dim ADDomains As New DataTable
@@ -468,8 +470,6 @@ Partial Class admin_securitygroups_default
                 SpecificDomainController = DomainControllerFQDN
             End If
 
-            Dim principalContext As New Object
-
             ' LDAP True uses the default port. False connects on 636 with SSL and Negotiate.
             If LDAP.ToString() = "True" Then
                 principalContext = New PrincipalContext(ContextType.Domain, SpecificDomainController, Session("PrivilegedAccountUserName").ToString(), Session("PrivilegedAccountPassword").ToString())
@@ -477,7 +477,7 @@ Partial Class admin_securitygroups_default
                 principalContext = New PrincipalContext(ContextType.Domain, SpecificDomainController & ":636", Nothing, ContextOptions.Negotiate Or ContextOptions.SecureSocketLayer, Session("PrivilegedAccountUserName").ToString(), Session("PrivilegedAccountPassword").ToString())
             End If
 
-            Dim group As GroupPrincipal = GroupPrincipal.FindByIdentity(principalContext, ObjectSID)
+            group = GroupPrincipal.FindByIdentity(principalContext, ObjectSID)
 
             If Not group Is Nothing Then
 
@@ -594,6 +594,9 @@ Partial Class admin_securitygroups_default
             HttpContext.Current.Session("stacktrace") = ex.StackTrace.ToString
             AddDebugInfoData("General Error", "Error Code = " & ex.Message.ToString & ", StackTrace = " & ex.StackTrace.ToString, "Error")
 
+        Finally
+            If group IsNot Nothing Then group.Dispose()
+            If TypeOf principalContext Is IDisposable Then principalContext.Dispose()
         End Try
 
     End Function
