@@ -1323,21 +1323,22 @@ Partial Class admin_securitygroups_default
         Dim strSQL As String = ""
 
         Try
-            Dim myConnection As New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
-            myConnection.Open()
-            strSQL = "SELECT * FROM [ADDomains] WHERE (FQDN = ?)"
-            Dim myCommand As New OleDbCommand(strSQL, myConnection)
-            myCommand.Parameters.AddWithValue("FQDN", FQDN)
-            Dim myReader As OleDbDataReader = myCommand.ExecuteReader()
-            If myReader.HasRows Then
-                While myReader.Read()
-                    strResult = myReader("ADDomainNetBIOS").ToString
-                End While
-            End If
+            Using myConnection As New OleDbConnection("Provider=SQLNCLI11;" & ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
+                myConnection.Open()
+                strSQL = "SELECT * FROM [ADDomains] WHERE (FQDN = ?)"
+                Dim myCommand As New OleDbCommand(strSQL, myConnection)
+                myCommand.Parameters.AddWithValue("FQDN", FQDN)
+                Dim myReader As OleDbDataReader = myCommand.ExecuteReader()
+                If myReader.HasRows Then
+                    While myReader.Read()
+                        strResult = myReader("ADDomainNetBIOS").ToString
+                    End While
+                End If
 
-            myReader.Dispose()
-            myCommand.Dispose()
-            myConnection.Dispose()
+                myReader.Dispose()
+                myCommand.Dispose()
+                myConnection.Dispose()
+            End Using
 
         Catch ex As Exception
             AddDebugInfoDataNoRedirect("General Error", "Error querying Active Directory - Error: " & ex.Message.ToString, "Error")
