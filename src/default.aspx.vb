@@ -152,7 +152,7 @@ Partial Class admin_securitygroups_default
                 HttpContext.Current.Session.Timeout = HttpContext.Current.Session("InactivityTimeout")
 
                 Dim scriptString As String = "syncProcessComplete();"
-                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "RunJavascript", scriptString.ToString(), True)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "RunJavascript", scriptString, True)
 
             Case "Delete"
 
@@ -325,7 +325,6 @@ Partial Class admin_securitygroups_default
         Dim sql As String = ""
 
         Dim Datatable As New DataTable
-        Datatable = New DataTable
         Datatable.Columns.Add("UserID")
         Datatable.Columns.Add("FirstName")
         Datatable.Columns.Add("Surname")
@@ -403,7 +402,6 @@ Partial Class admin_securitygroups_default
         Dim sql As String = ""
 
         Dim Datatable As New DataTable
-        Datatable = New DataTable
         Datatable.Columns.Add("SGMID")
         Datatable.Columns.Add("SecurityGroupID")
         Datatable.Columns.Add("UserID")
@@ -1210,7 +1208,7 @@ Partial Class admin_securitygroups_default
 
             ' The same rule applies here. LDAP False switches from AuthenticationTypes.Secure (1)
             ' to SecureSocketsLayer (2) and appends port 636.
-            If LDAP = CType("False", Boolean) Then
+            If LDAP = False Then
                 LDAPConnectionType = CType(2, Integer)
                 SpecificDomainController = SpecificDomainController + ":636"
             End If
@@ -1224,8 +1222,6 @@ Partial Class admin_securitygroups_default
                     Searcher.PropertiesToLoad.Add("department")
                     Searcher.PropertiesToLoad.Add("physicalDeliveryOfficeName")
                     Searcher.PropertiesToLoad.Add("userAccountControl")
-                    Dim serverTimeLimit As TimeSpan = Searcher.ServerTimeLimit
-                    Searcher.ServerTimeLimit = serverTimeLimit
                     ' The search matches on the account name only, across the whole subtree of the
                     ' chosen controller. The domain part of UserID is not used.
                     Searcher.Filter = "(&(objectClass=user)(SAMAccountName=" & UserAccountSAMName & "))"
@@ -1239,7 +1235,7 @@ Partial Class admin_securitygroups_default
 
                             ' The status comes from the last search result processed.
                             If IsActive(result.GetDirectoryEntry) Then
-                                ADUserAccountEnabledStatus = CType(0, Integer)
+                                ADUserAccountEnabledStatus = 0
 
                                 If result.GetDirectoryEntry().Properties.Contains("department") Then
                                     UserAccountDepartment = result.GetDirectoryEntry().Properties("department").Value.ToString
@@ -1270,13 +1266,13 @@ Partial Class admin_securitygroups_default
                                 End If
 
                             Else
-                                ADUserAccountEnabledStatus = CType(1, Integer)
+                                ADUserAccountEnabledStatus = 1
                             End If
 
                             rowCount += 1
 
                         Next
-                        If rowCount = 0 Then ADUserAccountEnabledStatus = CType(2, Integer)
+                        If rowCount = 0 Then ADUserAccountEnabledStatus = 2
 
                     End Using
 
@@ -1450,7 +1446,7 @@ Partial Class admin_securitygroups_default
 
         ' Call javascript function to display message box on screen
         Dim scriptString As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", scriptString.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", scriptString, True)
 
     End Sub
 

@@ -48,14 +48,12 @@ Namespace System.DirectoryServices
         End Function
 
         ' Entries matching filter under base ("" is the server's default base); attrs Nothing reads all.
-        Function Search(base As String, scope As Integer, filter As String, attrs As String(), Optional timeLimit As Integer = 0) As List(Of LdapEntry)
+        Function Search(base As String, scope As Integer, filter As String, attrs As String()) As List(Of LdapEntry)
             Dim found As New List(Of LdapEntry)
             SyncLock Connections
                 Dim conn = Connection()
-                Dim constraints = conn.SearchConstraints
-                constraints.ServerTimeLimit = timeLimit
                 Try
-                    Dim results = conn.Search(base, scope, filter, attrs, False, constraints)
+                    Dim results = conn.Search(base, scope, filter, attrs, False)
                     While results.hasMore()
                         found.Add(results.next())
                     End While
@@ -163,7 +161,6 @@ Namespace System.DirectoryServices
         Public Property PageSize As Integer
         Public Property SearchScope As SearchScope = SearchScope.Subtree
         Public ReadOnly Property PropertiesToLoad As New StringCollection
-        Public Property ServerTimeLimit As TimeSpan = TimeSpan.FromSeconds(-1)
         Public Property Filter As String = "(objectClass=*)"
 
         Public Function FindAll() As SearchResultCollection
@@ -173,7 +170,7 @@ Namespace System.DirectoryServices
                 PropertiesToLoad.CopyTo(attrs, 0)
             End If
             Dim results As New SearchResultCollection
-            For Each entry In Root.Server.Search(Root.Dn, SearchScope, Filter, attrs, Math.Max(0, CInt(ServerTimeLimit.TotalSeconds)))
+            For Each entry In Root.Server.Search(Root.Dn, SearchScope, Filter, attrs)
                 results.Add(New SearchResult(Root.Server, entry.DN))
             Next
             Return results
