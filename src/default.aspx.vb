@@ -1185,7 +1185,7 @@ Partial Class admin_securitygroups_default
 
     Function CheckADAccountStatus(ByVal UserID As String, ByVal FQDN As String, ByVal ADDomainLDAP As String, ByVal PrivilegedAccountUserName As String, ByVal PrivilegedAccountPassword As String, ByVal Department As String, ByVal Office As String, ByVal LDAP As Boolean, ByVal DomainControllerFQDN As String) As Integer
 
-        Dim LDAPConnectionType As Integer = 1
+        Dim LDAPConnectionType As AuthenticationTypes = AuthenticationTypes.Secure
         Dim ADUserAccountEnabledStatus As Integer = -1
         Dim rowCount As Integer = 0
         Dim AccountStatusResult As Integer
@@ -1206,10 +1206,10 @@ Partial Class admin_securitygroups_default
                 SpecificDomainController = DomainControllerFQDN
             End If
 
-            ' The same rule applies here. LDAP False switches from AuthenticationTypes.Secure (1)
-            ' to SecureSocketsLayer (2) and appends port 636.
+            ' The same rule applies here. LDAP False switches from Secure to SecureSocketsLayer and
+            ' appends port 636.
             If LDAP = False Then
-                LDAPConnectionType = CType(2, Integer)
+                LDAPConnectionType = AuthenticationTypes.SecureSocketsLayer
                 SpecificDomainController = SpecificDomainController + ":636"
             End If
 
