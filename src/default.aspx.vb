@@ -523,7 +523,7 @@ Partial Class admin_securitygroups_default
                                 Dim Office As String = ""
                                 Dim Department As String = ""
 
-                                Dim userLastName As String = user.DisplayName
+                                Dim userDisplayName As String = user.DisplayName
                                 Dim userFirstName As String = user.GivenName
                                 Dim userSurname As String = user.Surname
                                 Dim userEmailAddress As String = user.EmailAddress
@@ -563,7 +563,7 @@ Partial Class admin_securitygroups_default
                                 user.Dispose()
                                 user = Nothing
 
-                                userLastName = ""
+                                userDisplayName = ""
                                 userFirstName = ""
                                 userSurname = ""
                                 userEmailAddress = ""
