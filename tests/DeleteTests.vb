@@ -9,7 +9,7 @@ Public Class DeleteTests
     End Sub
 
     <Fact>
-    Public Sub Job7_DeleteRemovesTheGroupWithItsAccess()
+    Public Sub DeleteRemovesTheGroupWithItsAccess()
         AddUser("CORP\alice", "Alice", "Smith")
         Dim id = AddGroup("Finance", members:={"CORP\alice"})
         AddGroup("Sales")

@@ -11,7 +11,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub Job1_ListsEveryGroupWithItsDetails()
+    Public Sub ListsEveryGroupWithItsDetails()
         AddDomain()
         AddUser("CORP\alice", "Alice", "Smith")
         AddUser("CORP\bob", "Bob", "Jones")
@@ -40,7 +40,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub Job1_SortsAndFiltersWithTheKeptFunctions()
+    Public Sub SortsAndFiltersWithTheKeptFunctions()
         AddGroup("Finance")
         AddGroup("Sales")
         AddGroup("Admins")
@@ -60,7 +60,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub Job3_ExpandedRowListsTheGroupsMembers()
+    Public Sub ExpandedRowListsTheGroupsMembers()
         AddUser("CORP\alice", "Alice", "Smith")
         AddUser("CORP\bob", "Bob", "Jones")
         AddGroup("Finance", members:={"CORP\bob", "CORP\alice"})
@@ -73,7 +73,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub Job8_GridLayoutActionsSaveThePageSizeForTheUser()
+    Public Sub GridLayoutActionsSaveThePageSizeForTheUser()
         For i = 1 To 12
             AddGroup("Group " & i.ToString("00"))
         Next
@@ -91,7 +91,7 @@ Public Class GridTests
     End Sub
 
     <Fact>
-    Public Sub Job9_ToggleShowsThenHidesTheIDColumn()
+    Public Sub ToggleShowsThenHidesTheIDColumn()
         AddGroup("Finance")
         Dim browser As New Browser(Site)
         Assert.DoesNotContain("Sort$SecurityGroupID", browser.Open())

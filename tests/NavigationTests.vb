@@ -9,7 +9,7 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub Job2_RefusesAccountsWithoutTheRole()
+    Public Sub RefusesAccountsWithoutTheRole()
         Site.Sql("DELETE FROM SecurityAdministrators")
         Dim browser As New Browser(Site)
         browser.Open()
@@ -34,7 +34,7 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub Job4_GroupNameOpensTheEditPageOfItsKind()
+    Public Sub GroupNameOpensTheEditPageOfItsKind()
         AddGroup("Finance")
         AddGroup("Admins", "S-1-5-21-7-500")
         Dim browser As New Browser(Site)
@@ -45,7 +45,7 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub Job5_ManageMembersOpensTheMembersPageForLocalGroups()
+    Public Sub ManageMembersOpensTheMembersPageForLocalGroups()
         AddGroup("Finance")
         AddGroup("Admins", "S-1-5-21-7-500")
         Dim browser As New Browser(Site)
@@ -56,7 +56,7 @@ Public Class NavigationTests
     End Sub
 
     <Fact>
-    Public Sub Job10_LinksGoToTheSiblingScreens()
+    Public Sub LinksGoToTheSiblingScreens()
         Dim browser As New Browser(Site)
         For Each link In {"AddLocalSGButton addlocalsg.aspx", "AddADSGButton addadsg.aspx", "DebugGroupMembershipButton testad.aspx",
                           "DebugSyncDataButton debugadsyncdata.aspx", "ClonePermissionsButton clonepermissions.aspx"}

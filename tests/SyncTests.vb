@@ -19,7 +19,7 @@ Public Class SyncTests
     End Function
 
     <Fact>
-    Public Sub Job6_ManualSynchronizationMatchesTheDirectory()
+    Public Sub ManualSynchronizationMatchesTheDirectory()
         Setting("ADSyncAutoAddUsers", True)
         Setting("ADNoSecurityGroups", 2)
         AddUser("CORP\alice", "Alice", "Smith")
